@@ -83,23 +83,23 @@ Public Class torsaLio
                     Throw New ApplicationException(strErrorPath & " - ssp_GetStoreDetails4PrintOut")
                 End If
                 Dim strFromStoreDetailsXmlNode As XmlNode = strFromStoreDetailsXmlDoc.DocumentElement.SelectSingleNode("//StoreDetails/Store")
-                ' Attributes.Item returns Nothing for a missing attribute, so every attribute read
+                ' Attributes.ItemOf returns Nothing for a missing attribute, so every attribute read
                 ' here must exist on the Store node or .Value throws.
-                Dim strAddress1 As String = strFromStoreDetailsXmlNode.Attributes.Item("Address1").Value
-                Dim strAddress2 As String = strFromStoreDetailsXmlNode.Attributes.Item("Address2").Value
-                Dim strAddress3 As String = strFromStoreDetailsXmlNode.Attributes.Item("Address3").Value
-                Dim strLandline As String = strFromStoreDetailsXmlNode.Attributes.Item("LandLine").Value
+                Dim strAddress1 As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("Address1").Value
+                Dim strAddress2 As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("Address2").Value
+                Dim strAddress3 As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("Address3").Value
+                Dim strLandline As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("LandLine").Value
                 strClientName = Setup.GetClientName(Con)
-                Dim strFromStoreName As String = strFromStoreDetailsXmlNode.Attributes.Item("StoreName").Value
-                Dim strTemp1 As String = strFromStoreDetailsXmlNode.Attributes.Item("StoreName").Value
-                Dim strTIN As String = strFromStoreDetailsXmlNode.Attributes.Item("TINNumber").Value
-                Dim strCST As String = strFromStoreDetailsXmlNode.Attributes.Item("CSTNumber").Value
-                Dim strDL As String = strFromStoreDetailsXmlNode.Attributes.Item("DLNumber").Value
-                Dim strFromStoreBrandName As String = strFromStoreDetailsXmlNode.Attributes.Item("StoreBrandName").Value
+                Dim strFromStoreName As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
+                Dim strTemp1 As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
+                Dim strTIN As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("TINNumber").Value
+                Dim strCST As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("CSTNumber").Value
+                Dim strDL As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("DLNumber").Value
+                Dim strFromStoreBrandName As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("StoreBrandName").Value
 
                 ' The Precision attribute must be an integer string, or CInt throws. The resulting
                 ' format string is later passed to the report's Precision parameter.
-                cultureinfo = Helper.GetPrecision4FormatFnc(CInt(strFromStoreDetailsXmlNode.Attributes.Item("Precision").Value))
+                cultureinfo = Helper.GetPrecision4FormatFnc(CInt(strFromStoreDetailsXmlNode.Attributes.ItemOf("Precision").Value))
                 culturesep = Helper.GetPrecision4XtraReportQty(Con, False, Print_FromStoreCode, False, Nothing, False, Nothing)
                 Dim strToStoreDetailsXmlString As String = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_StoreCode)
                 Dim strStoreDetailsXmlDoc As XmlDocument
@@ -110,16 +110,16 @@ Public Class torsaLio
                     Throw New ApplicationException(strErrorPath & " - ssp_GetStoreDetails4PrintOut")
                 End If
                 Dim strStoreDetailsXmlNode As XmlNode = strStoreDetailsXmlDoc.DocumentElement.SelectSingleNode("//StoreDetails/Store")
-                Dim strStoreAddress1 As String = strStoreDetailsXmlNode.Attributes.Item("Address1").Value
-                Dim strStoreAddress2 As String = strStoreDetailsXmlNode.Attributes.Item("Address2").Value
-                Dim strStoreAddress3 As String = strStoreDetailsXmlNode.Attributes.Item("Address3").Value
-                Dim strCustomerName As String = strStoreDetailsXmlNode.Attributes.Item("StoreName").Value
-                Dim strCCTIN As String = strStoreDetailsXmlNode.Attributes.Item("TINNumber").Value
-                Dim strCCCST As String = strStoreDetailsXmlNode.Attributes.Item("CSTNumber").Value
-                Dim strCCDL As String = strStoreDetailsXmlNode.Attributes.Item("DLNumber").Value
-                Dim strCCLand As String = strStoreDetailsXmlNode.Attributes.Item("LandLine").Value
-                Dim strStoreName As String = strStoreDetailsXmlNode.Attributes.Item("StoreName").Value
-                Dim strStoreBrandName As String = strStoreDetailsXmlNode.Attributes.Item("StoreBrandName").Value
+                Dim strStoreAddress1 As String = strStoreDetailsXmlNode.Attributes.ItemOf("Address1").Value
+                Dim strStoreAddress2 As String = strStoreDetailsXmlNode.Attributes.ItemOf("Address2").Value
+                Dim strStoreAddress3 As String = strStoreDetailsXmlNode.Attributes.ItemOf("Address3").Value
+                Dim strCustomerName As String = strStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
+                Dim strCCTIN As String = strStoreDetailsXmlNode.Attributes.ItemOf("TINNumber").Value
+                Dim strCCCST As String = strStoreDetailsXmlNode.Attributes.ItemOf("CSTNumber").Value
+                Dim strCCDL As String = strStoreDetailsXmlNode.Attributes.ItemOf("DLNumber").Value
+                Dim strCCLand As String = strStoreDetailsXmlNode.Attributes.ItemOf("LandLine").Value
+                Dim strStoreName As String = strStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
+                Dim strStoreBrandName As String = strStoreDetailsXmlNode.Attributes.ItemOf("StoreBrandName").Value
                 Dim xm As XmlDocument
                 xm = New XmlDocument
                 xm.LoadXml(strValidationXmlString)
@@ -215,14 +215,14 @@ Public Class torsaLio
                     ' Validity 0 puts the Type property under two blank lines as the heading.
                     ' Validity 1 shows the cancelled caption. Any other value leaves the
                     ' designer's heading unchanged.
-                    If CDbl(strerrornode.Attributes.Item("TransactionValidity").Value) = 0 Then
+                    If CDbl(strerrornode.Attributes.ItemOf("TransactionValidity").Value) = 0 Then
                         tiXtraReport.CellHead.Text = vbCrLf & vbCrLf & Type & vbCrLf
-                    ElseIf CDbl(strerrornode.Attributes.Item("TransactionValidity").Value) = 1 Then
+                    ElseIf CDbl(strerrornode.Attributes.ItemOf("TransactionValidity").Value) = 1 Then
                         tiXtraReport.CellHead.Text = " Transferout Copy  Cancelled"
                     End If
 
                     tiXtraReport.lblTONo.Text = ": " & strTransferNo
-                    tiXtraReport.lblTODate.Text = " Date : " & strerrornode.Attributes.Item("TransferInDate").Value
+                    tiXtraReport.lblTODate.Text = " Date : " & strerrornode.Attributes.ItemOf("TransferInDate").Value
                     tiXtraReport.lblTOSeries.Text = ": " & CStr(Print_TransactionSeries)
                     tiXtraReport.lblFrmStore.Text = ": " & strTemp1
                     tiXtraReport.lblToStore.Text = ": " & strStoreName
@@ -253,7 +253,8 @@ Public Class torsaLio
                     ' additions.
                     DSall.Tables("TransferinDetail").AcceptChanges()
                     DSall.AcceptChanges()
-
+                    ' The report's DataMember and bindings below name the lines table ProductDetail.
+                    DSall.Tables("TransferinDetail").TableName = "ProductDetail"
 
                     tiXtraReport.DataSource = DSall
                     tiXtraReport.DataMember = "ProductDetail"
@@ -297,7 +298,7 @@ Public Class torsaLio
                     ' their commas. For example, "A", "", "C" gives "A, , C".
                     tiXtraReport.lblCusAddress.Text = Trim(strAddress1 & ", " & strAddress2 & ", " & strAddress3)
                     tiXtraReport.lblTrNo.Text = "Transfer Memo No   : " & CStr(Print_TransactionNumber)
-                    tiXtraReport.lblTrDate.Text = "Date :" & strerrornode.Attributes.Item("TransferInDate").Value
+                    tiXtraReport.lblTrDate.Text = "Date :" & strerrornode.Attributes.ItemOf("TransferInDate").Value
                     tiXtraReport.lblStore.Text = strStoreName
                     tiXtraReport.lblStrAddress.Text = Trim(strStoreAddress1 & ", " & strStoreAddress2 & ", " & strStoreAddress3)
 
@@ -309,8 +310,8 @@ Public Class torsaLio
 
                     ' The Remarks attribute must be present on the TransferIn node even when it is
                     ' empty.
-                    If strerrornode.Attributes.Item("Remarks").Value <> "" Then
-                        tiXtraReport.lblRemarks.Text = "Remarks : " & strerrornode.Attributes.Item("Remarks").Value
+                    If strerrornode.Attributes.ItemOf("Remarks").Value <> "" Then
+                        tiXtraReport.lblRemarks.Text = "Remarks : " & strerrornode.Attributes.ItemOf("Remarks").Value
                     Else
                         tiXtraReport.lblRemarks.Text = ""
                     End If
