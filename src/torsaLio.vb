@@ -218,7 +218,7 @@ Public Class torsaLio
                     If CDbl(strerrornode.Attributes.ItemOf("TransactionValidity").Value) = 0 Then
                         tiXtraReport.CellHead.Text = vbCrLf & vbCrLf & Type & vbCrLf
                     ElseIf CDbl(strerrornode.Attributes.ItemOf("TransactionValidity").Value) = 1 Then
-                        tiXtraReport.CellHead.Text = " Transferout Copy  Cancelled"
+                        tiXtraReport.CellHead.Text = " Transferin Copy  Cancelled"
                     End If
 
                     tiXtraReport.lblTONo.Text = ": " & strTransferNo

@@ -74,7 +74,7 @@ Public Class TransferInNoteTests
 
     <Fact>
     Public Sub CancelledTransferShowsTheCancelledCaption()
-        Assert.Equal(" Transferout Copy  Cancelled", Print(2, 1, "2026-12-02", 106).CellHead.Text)
+        Assert.Equal(" Transferin Copy  Cancelled", Print(2, 1, "2026-12-02", 106).CellHead.Text)
     End Sub
 
     <Fact>
