@@ -91,7 +91,6 @@ Public Class torsaLio
                 Dim strLandline As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("LandLine").Value
                 strClientName = Setup.GetClientName(Con)
                 Dim strFromStoreName As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
-                Dim strTemp1 As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("StoreName").Value
                 Dim strTIN As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("TINNumber").Value
                 Dim strCST As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("CSTNumber").Value
                 Dim strDL As String = strFromStoreDetailsXmlNode.Attributes.ItemOf("DLNumber").Value
@@ -224,7 +223,7 @@ Public Class torsaLio
                     tiXtraReport.lblTONo.Text = ": " & strTransferNo
                     tiXtraReport.lblTODate.Text = " Date : " & strerrornode.Attributes.ItemOf("TransferInDate").Value
                     tiXtraReport.lblTOSeries.Text = ": " & CStr(Print_TransactionSeries)
-                    tiXtraReport.lblFrmStore.Text = ": " & strTemp1
+                    tiXtraReport.lblFrmStore.Text = ": " & strFromStoreName
                     tiXtraReport.lblToStore.Text = ": " & strStoreName
                 End If
 
@@ -293,7 +292,7 @@ Public Class torsaLio
                     Next
                     ' For example, 12345.6 is shown as "12,345.60".
                     tiXtraReport.cellTotalAmount.Text = Format(totamt, "##,##0.00")
-                    tiXtraReport.lblCusName.Text = strTemp1
+                    tiXtraReport.lblCusName.Text = strFromStoreName
                     ' Trim only strips spaces at the ends, so empty address parts still leave
                     ' their commas. For example, "A", "", "C" gives "A, , C".
                     tiXtraReport.lblCusAddress.Text = Trim(strAddress1 & ", " & strAddress2 & ", " & strAddress3)
