@@ -49,8 +49,8 @@ Public Class torsaLio
             Dim strErrorPath As String
             ' Series and number are joined with no separator, for example "A" and 105 give "A105".
             Dim strTransferNo As String = CStr(Print_TransactionSeries) & CStr(Print_TransactionNumber)
-            Dim cultureinfo As String
-            Dim culturesep As String
+            Dim strPrecisionFormat As String
+            Dim strQtyFormat As String
 
             ParamTable = New Hashtable
             ParamTable.Add("fDate", Print_TransactionDate)
@@ -98,8 +98,8 @@ Public Class torsaLio
 
                 ' The Precision attribute must be an integer string, or CInt throws. The resulting
                 ' format string is later passed to the report's Precision parameter.
-                cultureinfo = Helper.GetPrecision4FormatFnc(CInt(strFromStoreDetailsXmlNode.Attributes.ItemOf("Precision").Value))
-                culturesep = Helper.GetPrecision4XtraReportQty(Con, False, Print_FromStoreCode, False, Nothing, False, Nothing)
+                strPrecisionFormat = Helper.GetPrecision4FormatFnc(CInt(strFromStoreDetailsXmlNode.Attributes.ItemOf("Precision").Value))
+                strQtyFormat = Helper.GetPrecision4XtraReportQty(Con, False, Print_FromStoreCode, False, Nothing, False, Nothing)
                 Dim strToStoreDetailsXmlString As String = GetResult4StoredProcedure("ssp_GetStoreDetails4PrintOut", Print_StoreCode)
                 Dim strStoreDetailsXmlDoc As XmlDocument
                 If strToStoreDetailsXmlString.Contains("<StoreDetails>") Then
@@ -276,7 +276,7 @@ Public Class torsaLio
                     tiXtraReport.cellMRP.DataBindings.Add("Text", DSall, "ProductDetail.MRP")
 
                     tiXtraReport.cellAmount.DataBindings.Add("Text", DSall, "ProductDetail.GrossAmount")
-                    tiXtraReport.Parameters("Precision").Value = CStr(cultureinfo)
+                    tiXtraReport.Parameters("Precision").Value = strPrecisionFormat
                     tiXtraReport.cellTotalQty.DataBindings.Add("Text", DSall, "ProductDetail.Quantity")
 
                     Dim Tin As Boolean
