@@ -48,7 +48,7 @@ Public Class torsaLio
 
             Dim strErrorPath As String
             ' Series and number are joined with no separator, for example "A" and 105 give "A105".
-            Dim strTransferNo As String = CStr(Print_TransactionSeries) & CStr(Print_TransactionNumber)
+            Dim strTransferNo As String = Print_TransactionSeries & Print_TransactionNumber
             Dim strPrecisionFormat As String
             Dim strQtyFormat As String
 
@@ -222,7 +222,7 @@ Public Class torsaLio
 
                     tiXtraReport.lblTONo.Text = ": " & strTransferNo
                     tiXtraReport.lblTODate.Text = " Date : " & strerrornode.Attributes.ItemOf("TransferInDate").Value
-                    tiXtraReport.lblTOSeries.Text = ": " & CStr(Print_TransactionSeries)
+                    tiXtraReport.lblTOSeries.Text = ": " & Print_TransactionSeries
                     tiXtraReport.lblFrmStore.Text = ": " & strFromStoreName
                     tiXtraReport.lblToStore.Text = ": " & strStoreName
                 End If
@@ -282,7 +282,7 @@ Public Class torsaLio
                     Dim Tin As Boolean
                     Dim totamt As Double = 0
                     Dim i As Integer = 0
-                    Tin = Helper.GetOptionValue(1, 20, Convert.ToInt32(Print_FromStoreCode), Con, Nothing)
+                    Tin = Helper.GetOptionValue(1, 20, Print_FromStoreCode, Con, Nothing)
                     For i = 0 To DSall.Tables(0).Rows.Count - 1
                         ' Blank rows hold DBNull, whose ToString is "", so they are skipped
                         ' instead of breaking the Double sum.
@@ -296,7 +296,7 @@ Public Class torsaLio
                     ' Trim only strips spaces at the ends, so empty address parts still leave
                     ' their commas. For example, "A", "", "C" gives "A, , C".
                     tiXtraReport.lblCusAddress.Text = Trim(strAddress1 & ", " & strAddress2 & ", " & strAddress3)
-                    tiXtraReport.lblTrNo.Text = "Transfer Memo No   : " & CStr(Print_TransactionNumber)
+                    tiXtraReport.lblTrNo.Text = "Transfer Memo No   : " & Print_TransactionNumber
                     tiXtraReport.lblTrDate.Text = "Date :" & strerrornode.Attributes.ItemOf("TransferInDate").Value
                     tiXtraReport.lblStore.Text = strStoreName
                     tiXtraReport.lblStrAddress.Text = Trim(strStoreAddress1 & ", " & strStoreAddress2 & ", " & strStoreAddress3)
